@@ -89,7 +89,7 @@ namespace KolorPicker_DemoVB
 		{
 			// change the background color of the Label control
 			// to the selected color
-			Label1.BackColor = KolorPicker1.SelectedColor();
+			Label1.BackColor = KolorPicker1.SelectedColor;
 		}
 	}
 }

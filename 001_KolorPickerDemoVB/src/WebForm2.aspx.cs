@@ -131,7 +131,7 @@ namespace KolorPicker_DemoVB
 		{
 			// change the background color of the Label control
 			// to the selected color
-			Label1.BackColor = KolorPicker1.SelectedColor();
+			Label1.BackColor = KolorPicker1.SelectedColor;
 		}
 
 		private void DropDownList1_SelectedIndexChanged(object sender, System.EventArgs e)
@@ -139,16 +139,16 @@ namespace KolorPicker_DemoVB
 			switch (DropDownList1.SelectedIndex) 
 			{
 				case 0:
-					KolorPicker1.Palette = KolorPicker.KPalette.Simple;
+					KolorPicker1.Palette = KolorPicker.KPalette.Basic;
 					break;
 				case 1:
-					KolorPicker1.Palette = KolorPicker.KPalette.StandardColors;
+					KolorPicker1.Palette = KolorPicker.KPalette.GreyScale;
 					break;
 				case 2:
-					KolorPicker1.Palette = KolorPicker.KPalette.Safe216;
+					KolorPicker1.Palette = KolorPicker.KPalette.WebSafe;
 					break;
 				case 3:
-					KolorPicker1.Palette = KolorPicker.KPalette.WebSmart;
+					KolorPicker1.Palette = KolorPicker.KPalette.Gradient;
 					break;
 			}
 		}

@@ -112,7 +112,7 @@ namespace KolorPicker_DemoVB
 			Label2.Text = (Label2.Text + "- <b>ColorChanged</b><br>");
 			// change the background color of the Label control
 			// to the selected color
-			Label1.BackColor = KolorPicker1.SelectedColor();
+			Label1.BackColor = KolorPicker1.SelectedColor;
 		}
 		private void KolorPicker1_Click(object sender, System.EventArgs e)
 		{

@@ -10,8 +10,8 @@ Namespace Fenrerix
         Public Overrides Function GetDesignTimeHtml() As String
             ' CType throws if this designer is attached to anything other than a KolorPicker.
             Dim k As Fenrerix.KolorPicker = CType(Component, Fenrerix.KolorPicker)
-            k.L1 = True
-            Return k.A1()
+            k.EvalCopyDetected = True
+            Return k.RenderKolorPicker()
         End Function
 
     End Class

@@ -39,6 +39,6 @@ namespace KolorPicker_DemoCS {
 		/// Only the label's background follows the picker; the text set in Page_Load is left as it
 		/// is.
 		/// </summary>
-		private void KolorPicker1_ColorChanged(object sender, EventArgs e) => Label1.BackColor = KolorPicker1.GetSelectedColor();
+		private void KolorPicker1_ColorChanged(object sender, EventArgs e) => Label1.BackColor = KolorPicker1.SelectedColor;
 	}
 }

@@ -44,7 +44,7 @@ namespace KolorPicker_DemoCS {
 		/// </summary>
 		private void KolorPicker1_ColorChanged(object sender, EventArgs e) {
 			Label2.Text += "- <b>ColorChanged</b><br>";
-			Label1.BackColor = KolorPicker1.GetSelectedColor();
+			Label1.BackColor = KolorPicker1.SelectedColor;
 		}
 
 		/// <summary>

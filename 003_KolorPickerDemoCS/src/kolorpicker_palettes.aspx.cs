@@ -33,7 +33,7 @@ namespace KolorPicker_DemoCS {
 			Load += new System.EventHandler(Page_Load);
 		}
 
-		private void KolorPicker1_ColorChanged(object sender, EventArgs e) => Label2.BackColor = KolorPicker1.GetSelectedColor();
+		private void KolorPicker1_ColorChanged(object sender, EventArgs e) => Label2.BackColor = KolorPicker1.SelectedColor;
 
 		/// <summary>
 		/// Index 0 to 3 must match the item order of DropDownList1; any other index leaves the
@@ -42,16 +42,16 @@ namespace KolorPicker_DemoCS {
 		private void DropDownList1_SelectedIndexChanged(object sender, EventArgs e) {
 			switch (DropDownList1.SelectedIndex) {
 				case 0:
-					KolorPicker1.SetPalette(KolorPicker.KPalette.CSafe);
+					KolorPicker1.Palette = KolorPicker.KPalette.WebSafe;
 					break;
 				case 1:
-					KolorPicker1.SetPalette(KolorPicker.KPalette.LongGrid);
+					KolorPicker1.Palette = KolorPicker.KPalette.GreyScale;
 					break;
 				case 2:
-					KolorPicker1.SetPalette(KolorPicker.KPalette.Grid);
+					KolorPicker1.Palette = KolorPicker.KPalette.Basic;
 					break;
 				case 3:
-					KolorPicker1.SetPalette(KolorPicker.KPalette.Spectrum);
+					KolorPicker1.Palette = KolorPicker.KPalette.Gradient;
 					break;
 			}
 		}
