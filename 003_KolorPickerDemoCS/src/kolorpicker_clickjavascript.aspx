@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="KolorPicker_DemoCS.kolorpicker_clickjavascript" %>
+<%@ Register TagPrefix="fenrerix" Namespace="Fenrerix" Assembly="KolorPicker" %>
+<html>
+<body>
+<form runat="server">
+<fenrerix:KolorPicker id="KolorPicker1" runat="server" ClickJavaScript="document.getElementById('Label1').style.backgroundColor=obj.id" />
+<asp:Label id="Label1" runat="server" />
+<input type="submit" value="Post">
+</form>
+</body>
+</html>
