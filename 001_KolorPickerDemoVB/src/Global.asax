@@ -1,0 +1,1 @@
+<%@ Application Inherits="KolorPicker_DemoVB.Global" %>
