@@ -43,12 +43,14 @@ Public Class ControlTests
 
     ''' <summary>
     ''' KPDesigner's two steps: Mono cannot build a ControlDesigner, so they run here directly.
+    ''' A picker with no Palette set, as the designer leaves it, draws the declared default, WebSafe.
     ''' </summary>
     <Fact>
     Public Sub DesignTimeViewIsPlainHtml()
         Dim html = New KolorPicker With {.EvalCopyDetected = True}.RenderKolorPicker()
         Assert.DoesNotContain("<script", html)
         Assert.Contains("<td width=""15"" bgcolor=""#FF0000"" id=""#FF0000""></td>", html)
+        Assert.Contains("<td width=""15"" bgcolor=""#003366"" id=""#003366""></td>", html)
     End Sub
 
 End Class

@@ -19,7 +19,7 @@ Public Class PageTests
     Public Sub PickedColourComesBackInTheLabel(url As String, view As String)
         Dim page = Sites.Fetch(url)
         Assert.Contains(view, page)
-        Assert.Matches("FenrerixPaletteBasicK?  \('KolorPicker1','Y'\);", page)
+        Assert.Matches("FenrerixPaletteWebSafeK?  \('KolorPicker1','Y'\);", page)
         Dim answer = Sites.Post(url, page, "KolorPicker1", "#00FF00")
         Assert.Contains("<span id=""Label1"" style=""background-color:Lime;"">The selected color is Lime</span>", answer)
     End Sub
@@ -88,7 +88,7 @@ Public Class PageTests
     ''' </summary>
     <Fact>
     Public Sub EveryPickerIsAnEvaluationCopy()
-        Dim basic = Sites.Fetch(Sites.CS & "kolorpicker_simple.aspx")
+        Dim basic = Sites.Fetch(Sites.VB & "WebForm2.aspx")
         Assert.Contains("- KolorPicker1 - - - start", basic)
         Assert.Contains("Evaluation copy", basic)
         Assert.DoesNotContain("www.vendor.example</a>", basic)

@@ -5,7 +5,7 @@
 <body>
 <form runat="server">
 <uc:nav runat="server" />
-<fenrerix:KolorPicker id="KolorPicker1" runat="server" />
+<fenrerix:KolorPicker id="KolorPicker1" runat="server" Palette="Basic" />
 <asp:Label id="Label2" runat="server" Text="Palette" />
 <asp:DropDownList id="DropDownList1" runat="server" AutoPostBack="True">
 <asp:ListItem>Basic</asp:ListItem>

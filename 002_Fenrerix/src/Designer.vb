@@ -32,7 +32,7 @@ Namespace Aspose.Obfuscator
                 Return _value
             End Get
             Set(ByVal Value As String)
-                Value = _value
+                _value = Value
             End Set
         End Property
 

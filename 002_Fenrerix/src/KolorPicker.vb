@@ -116,10 +116,10 @@ Namespace Fenrerix
 
         <Category("Appearance"), DefaultValue(KPalette.WebSafe), Bindable(True), Description("Type of color palette to select from.")> Public Property Palette() As KPalette
             Get
-                ' With nothing in ViewState the cast yields 0, which is Basic. Palette.ToString is
+                ' With nothing in ViewState this is WebSafe, the declared default. Palette.ToString is
                 ' part of the client script function names, so renaming an enum member changes
                 ' them.
-                Return CType(ViewState.Item("Palette"), KolorPicker.KPalette)
+                Return CType(If(ViewState.Item("Palette"), KPalette.WebSafe), KolorPicker.KPalette)
             End Get
             Set(ByVal Value As KPalette)
                 ViewState.Item("Palette") = Value
@@ -212,6 +212,7 @@ Namespace Fenrerix
             Dim StringScript As New StringBuilder
             Dim JSFunction1, JSFunction2, ShowMode As String
 
+            MyBase.OnPreRender(e)
             If Not Me.EvalCopyDetected Then
 
                 ' isIE and bJavaScript are set only here, and RenderKolorPicker reads them. When
@@ -703,6 +704,7 @@ Namespace Fenrerix
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             ' _kpID is the name of the control 
             _kpID = Replace(Me.UniqueID.ToString, ":", "_")
+            MyBase.OnLoad(e)
         End Sub
 
 
