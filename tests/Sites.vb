@@ -18,7 +18,7 @@ Public Class Sites
         Do Until File.Exists(Path.Combine(root.FullName, "serve.sh"))
             root = root.Parent
         Loop
-        For Each site In {"003_KolorPickerDemoCS/src 18080", "001_KolorPickerDemoVB/src 18090"}
+        For Each site In {"KolorPicker_DemoCS 18080", "KolorPicker_DemoVB 18090"}
             servers.Add(Process.Start(New ProcessStartInfo("bash", "-c ""exec ./serve.sh " & site & " >/dev/null 2>&1""") With {.WorkingDirectory = root.FullName, .UseShellExecute = False}))
         Next
         ' The first request to a site compiles its pages.
