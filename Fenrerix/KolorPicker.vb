@@ -26,10 +26,10 @@ Namespace Fenrerix
         Private bScript As Boolean = True       ' Show or not the client script
         Private _BackColorPalette As Color      ' Background color of the palette
         Private isIE As Boolean = False         ' True if the browser is IE
-        Private HasElementById As String        ' document.getElementById or document.all
+        Private GetElementJS As String          ' document.getElementById or document.all
         Private LicenseInfo As String           ' Registration text or "-" for an evaluation copy
         Private bJavaScript As Boolean = True   ' True if the browser supports JavaScript
-        Private ColBegin As String = """></td>"
+        Private CellEnd As String = """></td>"
         Friend EvalCopyDetected As Boolean = False
 
         ' the following strings are used to construct the HTML code sent to the browser
@@ -221,13 +221,13 @@ Namespace Fenrerix
 
                 ' Determine if the browser is IE or NS 
 
-                HasElementById = "document."
+                GetElementJS = "document."
                 ' The result is used as a call, "document.all  ('id')" or "document.getElementById
                 ' ('id')", so both forms take one id argument.
                 If isIE Then
-                    HasElementById += "all"
+                    GetElementJS += "all"
                 Else
-                    HasElementById += "getElementById"
+                    GetElementJS += "getElementById"
                 End If
 
                 bJavaScript = Me.Page.Request.Browser.JavaScript
@@ -385,10 +385,10 @@ Namespace Fenrerix
                     If Not Me.EvalCopyDetected AndAlso Me.Enabled Then
                         ' javascripts
                         .Append(SCRIPT_BEGIN)
-                        ' ColBegin ends each plain HTML palette cell. Here it wires the cell to
+                        ' CellEnd ends each plain HTML palette cell. Here it wires the cell to
                         ' this picker's click and over handlers. Otherwise cells close without
                         ' handlers.
-                        Me.ColBegin = """ onclick=""" & Me._kpID & "click(this)"" onmouseover=""" & Me._kpID & "over(this)""></td>"
+                        Me.CellEnd = """ onclick=""" & Me._kpID & "click(this)"" onmouseover=""" & Me._kpID & "over(this)""></td>"
                         ' The swatch markup is built inside single-quoted script strings. The
                         ' '+obj.id+' piece is joined in the browser, not on the server.
                         StrBuild1 = Me.TABLE_BEGIN & " border=""1"" width=""100%""><tr><td width=""16"" bgcolor=""'+obj.id+'"""
@@ -402,18 +402,18 @@ Namespace Fenrerix
                         Else
                             ' NS's Script for KolorPicker
                             If ShowMode = "" Then
-                                .Append("function ~c~over(obj) {").Append(HasElementById).Append("  ('~c~OverC').innerHTML='").Append(StrBuild1).Append(" ID=""~c~mo"">&nbsp;</td></tr></table>';").Append(HasElementById).Append("  ('~c~val').innerHTML=obj.id}").Append(vbCrLf)
+                                .Append("function ~c~over(obj) {").Append(GetElementJS).Append("  ('~c~OverC').innerHTML='").Append(StrBuild1).Append(" ID=""~c~mo"">&nbsp;</td></tr></table>';").Append(GetElementJS).Append("  ('~c~val').innerHTML=obj.id}").Append(vbCrLf)
                             End If
-                            .Append("function ~c~click(obj) {").Append(HasElementById).Append("  ('~c~SelC').innerHTML='").Append(StrBuild1)
+                            .Append("function ~c~click(obj) {").Append(GetElementJS).Append("  ('~c~SelC').innerHTML='").Append(StrBuild1)
                         End If
                         ' In pop-up mode the new swatch also reopens the palette when clicked.
                         If IsPopUp And Me.Enabled Then .Append(" onclick=""~c~Show()"" style=""cursor:hand""")
                         ' The input receives the "#RRGGBB" id of the clicked cell. This is the
                         ' value posted back.
-                        .Append(">&nbsp;&nbsp;</td></tr></table>';").Append(HasElementById).Append("  ('~c~').value=obj.id")
+                        .Append(">&nbsp;&nbsp;</td></tr></table>';").Append(GetElementJS).Append("  ('~c~').value=obj.id")
                         ' When typing is allowed, the text is selected so the user can overwrite
                         ' it at once.
-                        If Me.AllowTyping Then .Append(";").Append(HasElementById).Append("  ('~c~').select()")
+                        If Me.AllowTyping Then .Append(";").Append(GetElementJS).Append("  ('~c~').select()")
                         If Me.ClickJS1 <> "" Then .Append(";").Append(Me.ClickJS1)
                         ' With AutoPostBack the page reloads, so the pop-up is not hidden first.
                         ' The postback reference calls RaisePostBackEvent, which raises Click.
@@ -424,12 +424,12 @@ Namespace Fenrerix
                         End If
                         .Append("}").Append(vbCrLf)
                         If IsPopUp Then
-                            .Append("function ~c~Hide() {").Append(HasElementById).Append("  ('~c~Palette').style.visibility='hidden';")
+                            .Append("function ~c~Hide() {").Append(GetElementJS).Append("  ('~c~Palette').style.visibility='hidden';")
                             ' Hiding also clears the hover preview, so an old hover color does not
                             ' show when the palette reopens.
-                            If ShowMode = "" Then .Append("").Append(HasElementById).Append("  ('~c~OverC').innerHTML='';").Append(HasElementById).Append("  ('~c~val').innerHTML=''")
+                            If ShowMode = "" Then .Append("").Append(GetElementJS).Append("  ('~c~OverC').innerHTML='';").Append(GetElementJS).Append("  ('~c~val').innerHTML=''")
                             .Append("}").Append(vbCrLf)
-                            .Append("function ~c~Show() {").Append(HasElementById).Append("  ('~c~Palette').style.visibility='visible'}")
+                            .Append("function ~c~Show() {").Append(GetElementJS).Append("  ('~c~Palette').style.visibility='visible'}")
                         End If
                         .Append(SCRIPT_END)
                     End If
@@ -675,7 +675,7 @@ Namespace Fenrerix
                     ' "FFFFFFCCCCCC" gives two cells, and 13 characters would also give two.
                     For Item1 = 0 To (Len(colors) \ 6) - 1
                         Hcolor = colors.Substring((Item1 * 6), 6)
-                        .Append("<td width=""15"" bgcolor=""#").Append(Hcolor).Append(""" id=""#").Append(Hcolor).Append(Me.ColBegin)
+                        .Append("<td width=""15"" bgcolor=""#").Append(Hcolor).Append(""" id=""#").Append(Hcolor).Append(Me.CellEnd)
                     Next
                     .Append("</tr></table>")                                        ' Close the table row and the table
 
@@ -715,7 +715,7 @@ Namespace Fenrerix
         Private Function BuildOutputTextStyle() As String
             ' This function builds the text style from the font and fore color settings
             Dim st As String = ""
-            Dim Send As String = ""
+            Dim Decorations As String = ""
 
             With New StringBuilder
                 If Not ForeColor.IsEmpty Then _
@@ -730,11 +730,11 @@ Namespace Fenrerix
                     .Append("font-size:").Append(Me.Font.Size.ToString).Append(";")
                 ' Decorations are joined by spaces into one declaration. For example, underline
                 ' with strikeout gives "text-decoration:underline line-through ;".
-                If Me.Font.Underline Then Send &= "underline "
-                If Me.Font.Overline Then Send &= "overline "
-                If Me.Font.Strikeout Then Send &= "line-through "
-                If Send <> "" Then _
-                    .Append("text-decoration:").Append(Send).Append(";")
+                If Me.Font.Underline Then Decorations &= "underline "
+                If Me.Font.Overline Then Decorations &= "overline "
+                If Me.Font.Strikeout Then Decorations &= "line-through "
+                If Decorations <> "" Then _
+                    .Append("text-decoration:").Append(Decorations).Append(";")
                 st = .ToString
             End With
             Return st
