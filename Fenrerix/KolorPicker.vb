@@ -217,7 +217,7 @@ Namespace Fenrerix
 
                 ' isIE and bJavaScript are set only here, and RenderKolorPicker reads them. When
                 ' EvalCopyDetected is set they keep their field defaults: False and True.
-                isIE = CBool(Me.Page.Request.Browser.Browser = "IE")
+                isIE = Me.Page.Request.Browser.Browser = "IE"
 
                 ' Determine if the browser is IE or NS 
 
@@ -394,7 +394,7 @@ Namespace Fenrerix
                         StrBuild1 = Me.TABLE_BEGIN & " border=""1"" width=""100%""><tr><td width=""16"" bgcolor=""'+obj.id+'"""
 
                         If isIE Then
-                            ' IE's Javas Script for KolorPicker
+                            ' IE's JavaScript for KolorPicker
                             If ShowMode = "" Then
                                 .Append("function ~c~over(obj) {~c~OverC.innerHTML='").Append(StrBuild1).Append(" ID=""~c~mo"">&nbsp;</td></tr></table>';~c~val.innerHTML=obj.id}").Append(vbCrLf)
                             End If
@@ -427,7 +427,7 @@ Namespace Fenrerix
                             .Append("function ~c~Hide() {").Append(GetElementJS).Append("  ('~c~Palette').style.visibility='hidden';")
                             ' Hiding also clears the hover preview, so an old hover color does not
                             ' show when the palette reopens.
-                            If ShowMode = "" Then .Append("").Append(GetElementJS).Append("  ('~c~OverC').innerHTML='';").Append(GetElementJS).Append("  ('~c~val').innerHTML=''")
+                            If ShowMode = "" Then .Append(GetElementJS).Append("  ('~c~OverC').innerHTML='';").Append(GetElementJS).Append("  ('~c~val').innerHTML=''")
                             .Append("}").Append(vbCrLf)
                             .Append("function ~c~Show() {").Append(GetElementJS).Append("  ('~c~Palette').style.visibility='visible'}")
                         End If
@@ -446,9 +446,9 @@ Namespace Fenrerix
                         ' The caller's style and CssClass go on the outer table, except for a
                         ' minimal pop-up. In that case only the raw style attribute is copied.
                         .Append(" style=""").Append(BuildKolorPickerStyle()).Append("""")
-                        If Me.CssClass.ToString <> "" Then .Append(" class=""").Append(Me.CssClass.ToString).Append(""" ")
+                        If Me.CssClass <> "" Then .Append(" class=""").Append(Me.CssClass).Append(""" ")
                     ElseIf Me.Attributes("style") IsNot Nothing Then
-                        .Append(" style=""").Append(Me.Attributes("style").ToString).Append(";""")
+                        .Append(" style=""").Append(Me.Attributes("style")).Append(";""")
                     End If
 
                     .Append("><tr>")
@@ -485,7 +485,7 @@ Namespace Fenrerix
                         .Append(""" type=""hidden""")
                     End If
                     .Append(" value=""").Append(Kcolor).Append("""")
-                    If Me.AccessKey.ToString <> "" Then .Append(" accesskey=""").Append(Me.AccessKey.ToString).Append("""")
+                    If Me.AccessKey <> "" Then .Append(" accesskey=""").Append(Me.AccessKey).Append("""")
                     If Not Me.Enabled Then .Append(" disabled=""disabled""")
                     ' Read-only still posts the value, so palette clicks can change the color
                     ' while the keyboard cannot. Disabled fields are not posted.
@@ -625,12 +625,12 @@ Namespace Fenrerix
                     ' is then the only way to change the color, if AllowTyping is set.
                     .Append("<table id=""~c~main"" cellpadding=""0"" cellspacing=""4"" border=""0"" ")
                     .Append(" style=""").Append(BuildKolorPickerStyle()).Append("""")
-                    If Me.CssClass.ToString <> "" Then .Append(" class=""").Append(Me.CssClass.ToString).Append(""" ")
+                    If Me.CssClass <> "" Then .Append(" class=""").Append(Me.CssClass).Append(""" ")
                     .Append("><tr><td valign=""top"">").Append(vbCrLf)
                     .Append(TABLE_BEGIN).Append(" border=""1"" width=""100%"" bgcolor=""").Append(Kcolor).Append("""><tr><td width=""16"">&nbsp;</td></tr></table>").Append(vbCrLf)
                     .Append("</td><td><input id=""~c~"" name=""").Append(Me.UniqueID).Append("""")
                     .Append(" type=""text"" maxlength=""15"" style=""width:80"" value=""").Append(Kcolor).Append("""")
-                    If Me.AccessKey.ToString <> "" Then .Append(" accesskey=""").Append(Me.AccessKey.ToString).Append("""")
+                    If Me.AccessKey <> "" Then .Append(" accesskey=""").Append(Me.AccessKey).Append("""")
                     If Not Me.Enabled Then .Append(" disabled=""disabled""")
                     If Not Me.AllowTyping Then .Append(" readonly=""readonly""")
                     .Append(">&nbsp;</td></tr></table>")
@@ -690,9 +690,8 @@ Namespace Fenrerix
         ''' default gives "White", not "#FFFFFF".
         ''' </summary>
         Public Function SelectedColorHTML() As String
-            ' Extract the selected Color in funtion of the Color object and convert it to HTML ex: "#FFFFFF"
-            Dim c As String = ColorTranslator.ToHtml(SelectedColor)
-            Return c
+            ' Extract the selected Color in function of the Color object and convert it to HTML ex: "#FFFFFF"
+            Return ColorTranslator.ToHtml(SelectedColor)
         End Function
 
 
@@ -703,7 +702,7 @@ Namespace Fenrerix
         ''' </summary>
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             ' _kpID is the name of the control 
-            _kpID = Replace(Me.UniqueID.ToString, ":", "_")
+            _kpID = Replace(Me.UniqueID, ":", "_")
             MyBase.OnLoad(e)
         End Sub
 
@@ -714,14 +713,13 @@ Namespace Fenrerix
         ''' </summary>
         Private Function BuildOutputTextStyle() As String
             ' This function builds the text style from the font and fore color settings
-            Dim st As String = ""
             Dim Decorations As String = ""
 
             With New StringBuilder
                 If Not ForeColor.IsEmpty Then _
                     .Append("color:").Append(ColorTranslator.ToHtml(Me.ForeColor)).Append(";")
-                If Me.Font.Name.ToString <> "" Then _
-                    .Append("font-family:").Append(Me.Font.Name.ToString).Append(";")
+                If Me.Font.Name <> "" Then _
+                    .Append("font-family:").Append(Me.Font.Name).Append(";")
                 If Me.Font.Bold Then _
                     .Append("font-weight:bold;")
                 If Me.Font.Italic Then _
@@ -735,9 +733,8 @@ Namespace Fenrerix
                 If Me.Font.Strikeout Then Decorations &= "line-through "
                 If Decorations <> "" Then _
                     .Append("text-decoration:").Append(Decorations).Append(";")
-                st = .ToString
+                Return .ToString
             End With
-            Return st
         End Function
 
 
@@ -747,10 +744,9 @@ Namespace Fenrerix
         ''' </summary>
         Private Function BuildKolorPickerStyle() As String
             ' Set the appearance of the KolorPicker control
-            Dim st As String
             With New StringBuilder
                 If Not Me.Attributes("style") Is Nothing Then _
-                    .Append(Me.Attributes("style").ToString).Append(";")
+                    .Append(Me.Attributes("style")).Append(";")
                 If Not Me.BorderWidth.IsEmpty Then _
                     .Append("border-width:").Append(Me.BorderWidth.ToString).Append(";")
                 If Me.BorderStyle.ToString <> "" Then _
@@ -762,9 +758,8 @@ Namespace Fenrerix
                     .Append("border-color:").Append(ColorTranslator.ToHtml(Me.BorderColor)).Append(";")
                 If Not Me.ForeColor.IsEmpty Then _
                     .Append("color:").Append(ColorTranslator.ToHtml(Me.ForeColor)).Append(";")
-                st = .ToString
+                Return .ToString
             End With
-            Return st
         End Function
 
 
