@@ -1,5 +1,5 @@
 ''' <summary>
-''' The demo pages' jobs, over HTTP to the two sites as a browser posts them.
+''' What each demo page does, over HTTP to the two sites as a browser posts them.
 ''' </summary>
 <Collection("sites")>
 Public Class PageTests
